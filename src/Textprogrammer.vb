@@ -41,7 +41,7 @@ Public Class Textprogrammer
                 File = fs.ReadToEnd
                 fs.Close()
                 FileName = OpenFolder.FileName
-                StringArray = Split(FileName, "\")
+                StringArray = Split(FileName, IO.Path.DirectorySeparatorChar)
                 FileNameFile = StringArray(StringArray.Length - 1)
                 ' The name is cut at the first dot and fixed to exactly 16 characters, the same
                 ' width as a text line. For example, "panel.v2.csv" becomes "panel" followed by 11
