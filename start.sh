@@ -7,7 +7,7 @@ cd "$(dirname "$0")"
 [ -f stubs/ptyioctl.so ] || gcc -shared -fPIC -o stubs/ptyioctl.so stubs/ptyioctl.c -ldl
 dotnet build -v q -nologo src/WindowsApplication1.vbproj >/dev/null
 dotnet build -v q -nologo stubs/Controller.vbproj >/dev/null
-export LC_ALL=de_DE.ISO-8859-1 LD_PRELOAD="$PWD/stubs/ptyioctl.so" MONO_IOMAP=all
+export LC_ALL=de_DE.ISO-8859-1 LD_PRELOAD="$PWD/stubs/ptyioctl.so"
 socat pty,raw,echo=0,link=/dev/ttyUSB0 pty,raw,echo=0,link=/tmp/textprogrammer-controller &
 helpers=$!
 trap 'kill $helpers 2>/dev/null' EXIT
