@@ -16,9 +16,10 @@ Public Class FormTests
                  Dim Later As New System.Windows.Forms.Timer With {.Interval = 200}
                  AddHandler Later.Tick, Sub()
                                             Later.Stop()
-                                            IsDefaultInstance = App.ApplicationContext.MainForm Is Forms.Textprogrammer
-                                            Menu = String.Join(",", App.ApplicationContext.MainForm.MainMenuStrip.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
-                                            Forms.Textprogrammer.ProgrammBeendenToolStripMenuItem.PerformClick()
+                                            Dim Main As Textprogrammer = App.ApplicationContext.MainForm
+                                            IsDefaultInstance = Main Is Forms.Textprogrammer
+                                            Menu = String.Join(",", Main.MainMenuStrip.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+                                            Main.ProgrammBeendenToolStripMenuItem.PerformClick()
                                         End Sub
                  Later.Start()
                  App.Run(New String() {})

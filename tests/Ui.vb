@@ -1,6 +1,8 @@
 Imports System.Collections.Concurrent
 Imports System.Threading
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' The program's forms reach each other through My.Forms default instances, which belong to the
 ' thread that made them; every test therefore runs its form work on this one thread.
 Module Ui
