@@ -39,7 +39,7 @@ Module Controller
         Return ControllerType = "FW300" Or ControllerType = "FW303"
     End Function
 
-    Private Function Xor_(ByVal Buf As Byte(), ByVal First As Integer, ByVal Last As Integer) As Byte
+    Private Function Checksum(ByVal Buf As Byte(), ByVal First As Integer, ByVal Last As Integer) As Byte
         Dim ChkSum As Byte = 0
         For i = First To Last
             ChkSum = ChkSum Xor Buf(i)
@@ -51,7 +51,7 @@ Module Controller
         Dim Reply As Byte()
         Select Case Frame(1)
             Case 7      'Text schreiben: Adresse, 7, Token, Sprache, 16 Zeichen, Checksumme ab Byte 1
-                If Xor_(Frame, 1, 19) <> Frame(20) Then
+                If Checksum(Frame, 1, 19) <> Frame(20) Then
                     Reply = {1}         'CHKSUM_ERR
                 Else
                     Dim Text(15) As Byte
@@ -70,7 +70,7 @@ Module Controller
                     ReDim Reply(20)
                     Array.Copy(Frame, Reply, 4)
                     Array.Copy(Text, 0, Reply, 4, 16)
-                    Reply(20) = Xor_(Reply, 0, 19)
+                    Reply(20) = Checksum(Reply, 0, 19)
                 Else                'Byte 2 Bytes aus dem EEPROM ab Adresse Byte 3 (low), Byte 4 (high)
                     ReDim Reply(Frame(2) - 1)
                     Array.Copy(EEProm, Frame(3) + 256 * Frame(4), Reply, 0, Frame(2))
@@ -80,7 +80,7 @@ Module Controller
             Case Else   'Steuerungstyp: 16 Zeichen und deren XOR
                 ReDim Reply(16)
                 System.Text.Encoding.ASCII.GetBytes(ControllerType.PadRight(16).Substring(0, 16), 0, 16, Reply, 0)
-                Reply(16) = Xor_(Reply, 0, 15)
+                Reply(16) = Checksum(Reply, 0, 15)
         End Select
         sp.Write(Reply, 0, Reply.Length)
     End Sub

@@ -95,11 +95,13 @@ Module Ui
              End Sub, Answer(path, messages))
     End Sub
 
+    Function NewFolder() As String
+        Return IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+    End Function
+
     ' Writes the rows, CR LF after each, in Windows-1252 to a new folder and gives the path.
     Function Csv(ByVal name As String, ByVal ParamArray rows As String()) As String
-        Dim Dir = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
-        IO.Directory.CreateDirectory(Dir)
-        Dim Path = IO.Path.Combine(Dir, name)
+        Dim Path = IO.Path.Combine(NewFolder(), name)
         IO.File.WriteAllText(Path, String.Join(vbCrLf, rows) & vbCrLf, Text.Encoding.GetEncoding(1252))
         Return Path
     End Function
@@ -122,8 +124,7 @@ Class Line
     Private ReadOnly Helpers As New List(Of Process)
 
     Sub New(Optional ByVal ControllerType As String = Nothing, Optional ByVal Port As String = Nothing)
-        Dim Dir = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
-        IO.Directory.CreateDirectory(Dir)
+        Dim Dir = NewFolder()
         Me.Port = If(Port, IO.Path.Combine(Dir, "port"))
         FarEnd = IO.Path.Combine(Dir, "far")
         IO.File.Delete(Me.Port)
