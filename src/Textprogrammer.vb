@@ -106,7 +106,7 @@ Public Class Textprogrammer
         End If
         KopfObjekte = array(InitLine).Split(";")
         ReDim ZeilenObjekte(KopfObjekte.Length - 1)
-        lbl_SteuerungsTyp.Text = KopfObjekte(0)
+        lbl_SteuerungsTyp.Text = KopfObjekte(0).Replace(vbLf, "")
         ' FW300/FW303 write from language 1 upward; other types from language 2. Lower languages
         ' are only displayed.
         If lbl_SteuerungsTyp.Text = "FW300" Or lbl_SteuerungsTyp.Text = "FW303" Then

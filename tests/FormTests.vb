@@ -64,6 +64,20 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Sub Fw300FileWithARowAboveItsHeaderKeepsItsType()
+        Dim Path = Csv("linie3.csv",
+            "Textliste Linie 3;;;;",
+            "FW300;;0;1;2",
+            "Sprache;0;Deutsch;English;Francais",
+            "L01;1;Band läuft;Belt running;Bande en marche",
+            "L02;2;Band steht;Belt stopped;Bande arrêtée")
+        WithOpenFile(Path, Sub(Main)
+            Assert.Equal("FW300", Main.lbl_SteuerungsTyp.Text)
+            Assert.True(Languages(Main)(1).Enabled)
+        End Sub)
+    End Sub
+
+    <Fact>
     Sub FileWhoseNumbersDoNotRiseByOneIsRefused()
         Dim Path = Csv("luecke.csv", Panel(0), Panel(1), Panel(2), "T003;3;Öl;Oil;Huile;Olio")
         Dim Messages As New List(Of String)

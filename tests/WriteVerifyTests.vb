@@ -65,6 +65,17 @@ Public Class WriteVerifyTests
     End Sub
 
     <Fact>
+    Sub GetStringReadsTheControllerTypeAndSendCommandGetsItsEcho()
+        Using L As New Line("FW303")
+            Dim Com As New Serials(L.Port, 115200, Parity.None, 8, StopBits.One)
+            Assert.Equal(0, Com.GetString(0, 9, 1, 17, 200, True))
+            Assert.Equal("FW303".PadRight(16), Com.ControllerType)
+            Assert.Equal(0, Com.SendCommand(0, &H63, 5, &H34, &H12, 0, True))
+            Assert.Equal(0, Com.SendCommand(0, &H63, 5, &H12345, True))
+        End Using
+    End Sub
+
+    <Fact>
     Sub SendTextMapsTheControllersErrorBytesAndSilence()
         Using L As New Line()
             Dim FarEnd As New SerialPort(L.FarEnd, 115200, Parity.None, 8, StopBits.One)
