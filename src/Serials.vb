@@ -128,7 +128,10 @@ Public Class Serials
                 ' Stale bytes are discarded first so they are not taken as this frame's reply.
                 .DiscardInBuffer()
                 .Write(SendBuf, 0, 7)
-                .Read(RecBuf, 0, 7) 'bei Kommsndos nicht warten auf Frage, sondern Antwort
+                i = 0
+                While i < 7     'Read liefert, was schon da ist; bis alle 7 Bytes da sind
+                    i += .Read(RecBuf, i, 7 - i) 'bei Kommsndos nicht warten auf Frage, sondern Antwort
+                End While
             End With
 
             ' A reply is valid when the XOR over all 7 bytes, checksum included, is 0.
@@ -165,6 +168,7 @@ Public Class Serials
     Public Function SendCommand(ByVal Adresse As Byte, ByVal Command As Byte, ByVal ParaID As Byte, ByVal Value As Long, ByVal Ack As Boolean) As Integer
         'Function for sending commands with 16 bit Parameter to the Controller.
         Dim ChkSum As Byte
+        Dim n As Integer
 
         Try
             sp.ReadTimeout = 200        'Read fuer 200ms abwarten, dann TimeOut Exception
@@ -181,7 +185,10 @@ Public Class Serials
                 SendBuf(6) = (SendBuf(0) Xor SendBuf(1) Xor SendBuf(2) Xor SendBuf(3) Xor SendBuf(4) Xor SendBuf(5))
                 .DiscardInBuffer()
                 .Write(SendBuf, 0, 7)
-                .Read(RecBuf, 0, 7) 'bei Kommsndos nicht warten auf Frage, sondern Antwort
+                n = 0
+                While n < 7     'Read liefert, was schon da ist; bis alle 7 Bytes da sind
+                    n += .Read(RecBuf, n, 7 - n) 'bei Kommsndos nicht warten auf Frage, sondern Antwort
+                End While
             End With
 
 
@@ -247,6 +254,9 @@ Public Class Serials
                     sp.Close()
                     Return (ERR_TIMEOUT_ACK)           'Timeout errror
                 End If
+                ' Latin-1 gives each byte the character of the same code, so bytes of &H80 and
+                ' above, the checksum among them, keep their value.
+                .Encoding = System.Text.Encoding.GetEncoding(28591)
                 ret = .Read(RecBuf, 0, StrLength)
             End With
 
@@ -407,9 +417,10 @@ Public Class Serials
                     End If
 
                 ElseIf .BytesToRead = 1 Then
-                    If SendBuf(0) = 0 Then        'Dann alles OK
+                    .Read(ByteArr, 0, 1)         'Das Ack einlesen
+                    If ByteArr(0) = 0 Then        'Dann alles OK
                     Else
-                        Select Case SendBuf(0)
+                        Select Case ByteArr(0)
                             Case CHKSUM_ERR
                                 sp.Close()
                                 Return (ERR_CHECKSUM)            'checksum error 

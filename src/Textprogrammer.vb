@@ -46,7 +46,7 @@ Public Class Textprogrammer
                 ' The name is cut at the first dot and fixed to exactly 16 characters, the same
                 ' width as a text line. For example, "panel.v2.csv" becomes "panel" followed by 11
                 ' spaces.
-                FileNameFile = FileNameFile.Substring(0, FileNameFile.IndexOf("."))
+                FileNameFile = FileNameFile.Split(".")(0)
                 If FileNameFile.Length > 16 Then
                     FileNameFile = FileNameFile.Substring(0, 16)
                 Else
@@ -56,6 +56,7 @@ Public Class Textprogrammer
                 End If
             Catch ex As Exception
                 MsgBox("Datei wird von einem anderen Programm verwendet")
+                Exit Sub
             End Try
 
             ParseError = ParseFile(File)
@@ -86,8 +87,8 @@ Public Class Textprogrammer
         Dim i As Integer
         Dim k As Integer
         Dim m As Integer
-        'Zeile nach Carriage Return aufteilen
-        array = zeile.Split(vbCr)
+        'Zeile nach Carriage Return aufteilen; CR LF zaehlt als ein Zeilenende
+        array = zeile.Replace(vbCrLf, vbCr).Split(vbCr)
         'Array zuweisen
         NumberOfLines = array.Length
         ' Trailing lines shorter than 3 characters, such as the empty piece after the final CR,
@@ -106,7 +107,7 @@ Public Class Textprogrammer
         End If
         KopfObjekte = array(InitLine).Split(";")
         ReDim ZeilenObjekte(KopfObjekte.Length - 1)
-        lbl_SteuerungsTyp.Text = KopfObjekte(0).Replace(vbLf, "")
+        lbl_SteuerungsTyp.Text = KopfObjekte(0)
         ' FW300/FW303 write from language 1 upward; other types from language 2. Lower languages
         ' are only displayed.
         If lbl_SteuerungsTyp.Text = "FW300" Or lbl_SteuerungsTyp.Text = "FW303" Then
@@ -116,9 +117,12 @@ Public Class Textprogrammer
         End If
         Startspalte = 0
         ' Startspalte is the first header cell equal to "0", the first language column.
-        While KopfObjekte(Startspalte) <> "0" And Startspalte < KopfObjekte.Length
+        While Startspalte < KopfObjekte.Length AndAlso KopfObjekte(Startspalte) <> "0"
             Startspalte += 1
         End While
+        If Startspalte >= KopfObjekte.Length Then
+            Return -1
+        End If
         Stopspalte = KopfObjekte.Length - 1
         ' Empty header cells at the right end are trimmed, but never past Startspalte.
         While KopfObjekte(Stopspalte).Length < 1 And Stopspalte > Startspalte
@@ -208,6 +212,9 @@ Public Class Textprogrammer
             Me.Controls.Remove(CB_Language(SpracheNummer))
             Me.Controls.Remove(TB_Language(SpracheNummer))
             Me.Controls.Remove(BT_Language(SpracheNummer))
+            CB_Language(SpracheNummer)?.Dispose()
+            TB_Language(SpracheNummer)?.Dispose()
+            BT_Language(SpracheNummer)?.Dispose()
             SpracheNummer += 1
         Loop Until SpracheNummer = 11
 
@@ -347,16 +354,18 @@ Public Class Textprogrammer
                 If CB_Language(AktSprache).Checked And AktSprache >= FirstProgSprache Then
                     'Zeichen ersetzen
                     sendtext = ReplaceChars(sendtext, CByte(AktSprache))
-                    'Text senden und Fehlerüberprüfung
-                    ErrState = COM.SendText(0, 7, SteuerNr, CByte(AktSprache), sendtext, 50, True)
-                    If ErrState <> 0 Then
-                        Result = MsgBox("Fehler beim Senden: " & ErrState, MsgBoxStyle.RetryCancel)
-                        If Result = MsgBoxResult.Cancel Then
-                            ' Cancel sets the state to idle, which ends both loops at their next
-                            ' test.
-                            btn_reset_Click(False, EventArgs.Empty)
+                    'Text senden und Fehlerüberprüfung; Retry sendet erneut
+                    Do
+                        ErrState = COM.SendText(0, 7, SteuerNr, CByte(AktSprache), sendtext, 50, True)
+                        If ErrState <> 0 Then
+                            Result = MsgBox("Fehler beim Senden: " & ErrState, MsgBoxStyle.RetryCancel)
+                            If Result = MsgBoxResult.Cancel Then
+                                ' Cancel sets the state to idle, which ends both loops at their next
+                                ' test.
+                                btn_reset_Click(False, EventArgs.Empty)
+                            End If
                         End If
-                    End If
+                    Loop While ErrState <> 0 And Result = MsgBoxResult.Retry
                     ' This waits 20 ms between send and read. Timer1_Tick disables the timer,
                     ' which ends the DoEvents loop.
                     Timer1.Enabled = True
@@ -392,20 +401,25 @@ Public Class Textprogrammer
                 End If
                 AktSprache += 1
             End While
-            AktLine += 1
+            ' A line stopped before its last language is sent again from the start on resume.
+            If AktSprache > Stopspalte - Startspalte Then
+                AktLine += 1
+            End If
         End While
         'Ausgabe Programmname
         sendtext = FileNameFile
 
         ' The program name goes out with line number 255 and language 0 after every exit from the
         ' loop, including stop and cancel.
-        ErrState = COM.SendText(0, 7, CByte(255), CByte(0), sendtext, 50, True)
-        If ErrState <> 0 Then
-            Result = MsgBox("Fehler beim Senden: " & ErrState, MsgBoxStyle.RetryCancel)
-            If Result = MsgBoxResult.Cancel Then
-                btn_reset_Click(False, EventArgs.Empty)
+        Do
+            ErrState = COM.SendText(0, 7, CByte(255), CByte(0), sendtext, 50, True)
+            If ErrState <> 0 Then
+                Result = MsgBox("Fehler beim Senden: " & ErrState, MsgBoxStyle.RetryCancel)
+                If Result = MsgBoxResult.Cancel Then
+                    btn_reset_Click(False, EventArgs.Empty)
+                End If
             End If
-        End If
+        Loop While ErrState <> 0 And Result = MsgBoxResult.Retry
         ' Only a completed run returns to idle. After a stop, AktLine is kept so the next click
         ' resumes there.
         If AktLine = FileArray.Length Then
@@ -420,7 +434,7 @@ Public Class Textprogrammer
 
         Lbl_IstSoll.Text = line & "/" & FileArray.Length - 1
 
-        Lbl_SendeDauer.Text = dauer.Seconds.ToString & "." & dauer.Milliseconds.ToString & "sek."
+        Lbl_SendeDauer.Text = Int(dauer.TotalSeconds).ToString & "." & dauer.Milliseconds.ToString & "sek."
 
         TB_Language(sprache).Text = text
 

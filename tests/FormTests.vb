@@ -74,18 +74,29 @@ Public Class FormTests
         WithOpenFile(Path, Sub(Main)
             Assert.Equal("FW300", Main.lbl_SteuerungsTyp.Text)
             Assert.True(Languages(Main)(1).Enabled)
+            Assert.Equal("L01", Main.FileArray(1)(0))
         End Sub)
     End Sub
 
     <Fact>
-    Sub FileWhoseNumbersDoNotRiseByOneIsRefused()
-        Dim Path = Csv("luecke.csv", Panel(0), Panel(1), Panel(2), "T003;3;Öl;Oil;Huile;Olio")
+    Sub FileThatIsGoneOrWhoseNumbersOrHeaderAreWrongIsRefused()
+        Dim Gone = Csv("weg.csv", Panel)
         Dim Messages As New List(Of String)
-        WithOpenFile(Path, Sub(Main)
-            Assert.Empty(Languages(Main))
-            Assert.NotEqual(420, Main.Height)
-        End Sub, Messages)
-        Assert.Equal({"Datei wird von einem anderen Programm verwendet"}, Messages)
+        For Each Path In {Csv("luecke.csv", Panel(0), Panel(1), Panel(2), "T003;3;Öl;Oil;Huile;Olio"),
+                          Csv("ohne0.csv", "FW300;10;11;12", Panel(1), Panel(2)), Gone}
+            OnUi(Sub()
+                     Dim Main = Fresh()
+                     Main.DateiÖffnenToolStripMenuItem.PerformClick()
+                     Assert.Empty(Languages(Main))
+                     Assert.NotEqual(420, Main.Height)
+                 End Sub, Function(f)
+                              Dim Taken = Answer(Path, Messages)(f)
+                              ' Gone is deleted once chosen, before the program reads it.
+                              If Path = Gone Then IO.File.Delete(Path)
+                              Return Taken
+                          End Function)
+        Next
+        Assert.Equal(Enumerable.Repeat("Datei wird von einem anderen Programm verwendet", 3), Messages)
     End Sub
 
     <Fact>

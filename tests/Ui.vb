@@ -58,15 +58,15 @@ Module Ui
     End Sub
 
     ' Answers the Open dialog with the file, as a user types its path and clicks Open; a message
-    ' box is closed with Cancel and its text added to messages, where the test gives that list.
-    Function Answer(ByVal path As String, Optional ByVal messages As List(Of String) = Nothing) As Func(Of Form, Boolean)
+    ' box is closed with reply and its text added to messages, where the test gives that list.
+    Function Answer(ByVal path As String, Optional ByVal messages As List(Of String) = Nothing, Optional ByVal reply As DialogResult = DialogResult.Cancel) As Func(Of Form, Boolean)
         Return Function(f)
                    If f.Text = "Open" Then
                        f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
                        f.Controls.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
                    ElseIf messages IsNot Nothing Then
                        messages.Add(MessageText(f))
-                       f.DialogResult = DialogResult.Cancel
+                       f.DialogResult = reply
                    End If
                    Return f.Text = "Open" Or messages IsNot Nothing
                End Function
@@ -87,12 +87,12 @@ Module Ui
     End Function
 
     ' A new main form, and the file opened through Datei > Datei öffnen, as a user does.
-    Sub WithOpenFile(ByVal path As String, ByVal test As Action(Of Textprogrammer), Optional ByVal messages As List(Of String) = Nothing)
+    Sub WithOpenFile(ByVal path As String, ByVal test As Action(Of Textprogrammer), Optional ByVal messages As List(Of String) = Nothing, Optional ByVal reply As DialogResult = DialogResult.Cancel)
         OnUi(Sub()
                  Dim Main = Fresh()
                  Main.DateiÖffnenToolStripMenuItem.PerformClick()
                  test(Main)
-             End Sub, Answer(path, messages))
+             End Sub, Answer(path, messages, reply))
     End Sub
 
     Function NewFolder() As String
