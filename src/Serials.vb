@@ -168,7 +168,7 @@ Public Class Serials
     Public Function SendCommand(ByVal Adresse As Byte, ByVal Command As Byte, ByVal ParaID As Byte, ByVal Value As Long, ByVal Ack As Boolean) As Integer
         'Function for sending commands with 16 bit Parameter to the Controller.
         Dim ChkSum As Byte
-        Dim n As Integer
+        Dim i As Integer
 
         Try
             sp.ReadTimeout = 200        'Read fuer 200ms abwarten, dann TimeOut Exception
@@ -185,9 +185,9 @@ Public Class Serials
                 SendBuf(6) = (SendBuf(0) Xor SendBuf(1) Xor SendBuf(2) Xor SendBuf(3) Xor SendBuf(4) Xor SendBuf(5))
                 .DiscardInBuffer()
                 .Write(SendBuf, 0, 7)
-                n = 0
-                While n < 7     'Read liefert, was schon da ist; bis alle 7 Bytes da sind
-                    n += .Read(RecBuf, n, 7 - n) 'bei Kommsndos nicht warten auf Frage, sondern Antwort
+                i = 0
+                While i < 7     'Read liefert, was schon da ist; bis alle 7 Bytes da sind
+                    i += .Read(RecBuf, i, 7 - i) 'bei Kommsndos nicht warten auf Frage, sondern Antwort
                 End While
             End With
 

@@ -87,7 +87,7 @@ Public Class Textprogrammer
         Dim i As Integer
         Dim k As Integer
         Dim m As Integer
-        'Zeile nach Carriage Return aufteilen; CR LF zaehlt als ein Zeilenende
+        'Zeile nach Carriage Return aufteilen; CR LF zählt als ein Zeilenende
         array = zeile.Replace(vbCrLf, vbCr).Split(vbCr)
         'Array zuweisen
         NumberOfLines = array.Length
