@@ -331,7 +331,7 @@ Public Class Serials
                     .Read(RecBuf, 0, 1)         'Das Ack zur Sicht einlesen
                     ' The controller's positive ACK codes are mapped to the negative ERR_ codes
                     ' returned by this class.
-                    If RecBuf(0) = 0 Then        'Dann alles OK
+                    If RecBuf(0) = FRAME_OK Then        'Dann alles OK
                     Else                         'Error Code abarbeiten
                         Select Case RecBuf(0)
                             Case CHKSUM_ERR
@@ -369,7 +369,6 @@ Public Class Serials
         'Function for reading Texts from the Controller
         'Alwasy 16 chars.
         'With ControllerTest, max 6 lines with max 16 chars each can be read.
-        Dim RecBuf(20) As Char
         Dim ByteArr(20) As Byte
         Dim ChkSum As Byte
         Dim i As Integer
@@ -418,7 +417,7 @@ Public Class Serials
 
                 ElseIf .BytesToRead = 1 Then
                     .Read(ByteArr, 0, 1)         'Das Ack einlesen
-                    If ByteArr(0) = 0 Then        'Dann alles OK
+                    If ByteArr(0) = FRAME_OK Then        'Dann alles OK
                     Else
                         Select Case ByteArr(0)
                             Case CHKSUM_ERR
@@ -457,7 +456,6 @@ Public Class Serials
         'Function for reading Texts from the EEPROM of the Controller
         'we can read up to max 16 chars at one time.
         'The starting postion in the EE can be choosen with EEAdresse.
-        Dim RecBuf(20) As Char
         Dim ByteArr(20) As Byte
 
         Try
