@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Text
 
 Public Class Textprogrammer
-    ' A COM object for serial communication
+    ' The serial line to the controller
     Friend COM As New Serials
     Friend File As String
     Friend FileArray As String()()
@@ -78,12 +78,12 @@ Public Class Textprogrammer
         Dim zeile As String = file
         Dim spalte As Integer
         Dim line As Integer
-        Dim BindestrichPos As Integer
+        Dim KommaPos As Integer
         Dim array() As String
         Dim arraycount As Integer
         Dim KopfObjekte() As String
         Dim ZeilenObjekte() As String
-        Dim ZeilenObjekteTalk() As String
+        Dim ZeilenObjekteAlle() As String
         Dim i As Integer
         Dim k As Integer
         Dim m As Integer
@@ -145,9 +145,9 @@ Public Class Textprogrammer
             ElseIf arraycount > KopfObjekte.Length Then
                 ReDim Preserve ZeilenObjekte(KopfObjekte.Length - 1)
 
-                ZeilenObjekteTalk = array(line).Split(";")
+                ZeilenObjekteAlle = array(line).Split(";")
                 For i = 0 To KopfObjekte.Length - 1
-                    ZeilenObjekte(i) = ZeilenObjekteTalk(i)
+                    ZeilenObjekte(i) = ZeilenObjekteAlle(i)
                 Next
 
             End If
@@ -186,9 +186,9 @@ Public Class Textprogrammer
                     FileArray(line)(spalte) = Mid(FileArray(0)(spalte), 1, 3) & " " & line & "/" & spalte
                 End If
                 ' Text after the first comma is dropped, unless the comma is the first character.
-                BindestrichPos = FileArray(line)(spalte).IndexOf(",")
-                If BindestrichPos > 0 Then
-                    FileArray(line)(spalte) = FileArray(line)(spalte).Substring(0, BindestrichPos)
+                KommaPos = FileArray(line)(spalte).IndexOf(",")
+                If KommaPos > 0 Then
+                    FileArray(line)(spalte) = FileArray(line)(spalte).Substring(0, KommaPos)
                 End If
             Next spalte
         Next line
@@ -202,7 +202,7 @@ Public Class Textprogrammer
 
     Private Sub InitializeControls(locFileArray As String()())
 
-        Dim anzahlSprachen As Integer
+        Dim letzteSprache As Integer
         Dim SpracheNummer As Integer
 
         SpracheNummer = 0
@@ -218,10 +218,9 @@ Public Class Textprogrammer
             SpracheNummer += 1
         Loop Until SpracheNummer = 11
 
-        ' This is the index of the last language, one less than the language count.
-        anzahlSprachen = Stopspalte - Startspalte
+        letzteSprache = Stopspalte - Startspalte
 
-        For SpracheNummer = 0 To anzahlSprachen
+        For SpracheNummer = 0 To letzteSprache
             CB_Language(SpracheNummer) = New System.Windows.Forms.CheckBox
             With CB_Language(SpracheNummer)
                 .Left = 10
@@ -240,7 +239,7 @@ Public Class Textprogrammer
             CB_Language(1).Checked = True
             CB_Language(1).Enabled = False
         End If
-        For SpracheNummer = 0 To anzahlSprachen
+        For SpracheNummer = 0 To letzteSprache
             TB_Language(SpracheNummer) = New System.Windows.Forms.TextBox
             With TB_Language(SpracheNummer)
                 .Left = 140
@@ -256,7 +255,7 @@ Public Class Textprogrammer
             TB_Language(1).Text = locFileArray(1)(Startspalte + 1)
             TB_Language(1).Enabled = False
         End If
-        For SpracheNummer = 1 To anzahlSprachen
+        For SpracheNummer = 1 To letzteSprache
             BT_Language(SpracheNummer) = New System.Windows.Forms.Button
             With BT_Language(SpracheNummer)
                 .Left = 250
@@ -267,7 +266,7 @@ Public Class Textprogrammer
                 .Tag = SpracheNummer
             End With
             Me.Controls.Add(BT_Language(SpracheNummer))
-            AddHandler BT_Language(SpracheNummer).Click, AddressOf MyHandler
+            AddHandler BT_Language(SpracheNummer).Click, AddressOf BT_Language_Click
         Next
 
         ' This resets the run state and fills the text boxes with row 1.
@@ -275,10 +274,10 @@ Public Class Textprogrammer
 
     End Sub
 
-    Private Sub MyHandler(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BT_Language_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        Dim lokButton1 As Button = DirectCast(sender, Button)
-        Select Case lokButton1.Tag
+        Dim lokButton As Button = DirectCast(sender, Button)
+        Select Case lokButton.Tag
             Case 1
 
             Case 2
