@@ -39,8 +39,6 @@ Public Class SerialPortEinstellungen
             Rb_Com4.Visible = False
         End If
         'Highlighten des ausgewählten COM-Ports
-        Dim ComPort As String
-        ComPort = Textprogrammer.COM.PortName
         ' Only the first button whose text matches the current port name is checked; no match
         ' leaves none checked.
         Select Case Textprogrammer.COM.PortName

@@ -75,11 +75,10 @@ Public Class Textprogrammer
 
     Private Function ParseFile(file As String) As Integer
 
-        Dim zeile As String = file
         Dim spalte As Integer
         Dim line As Integer
         Dim KommaPos As Integer
-        Dim array() As String
+        Dim Zeilen() As String
         Dim arraycount As Integer
         Dim KopfObjekte() As String
         Dim ZeilenObjekte() As String
@@ -87,25 +86,25 @@ Public Class Textprogrammer
         Dim i As Integer
         Dim k As Integer
         Dim m As Integer
-        'Zeile nach Carriage Return aufteilen; CR LF zählt als ein Zeilenende
-        array = zeile.Replace(vbCrLf, vbCr).Split(vbCr)
+        'Datei nach Carriage Return in Zeilen aufteilen; CR LF zählt als ein Zeilenende
+        Zeilen = file.Replace(vbCrLf, vbCr).Split(vbCr)
         'Array zuweisen
-        NumberOfLines = array.Length
+        NumberOfLines = Zeilen.Length
         ' Trailing lines shorter than 3 characters, such as the empty piece after the final CR,
         ' are dropped.
-        While array(NumberOfLines - 1).Length < 3
+        While Zeilen(NumberOfLines - 1).Length < 3
             NumberOfLines = NumberOfLines - 1
         End While
-        ReDim Preserve array(NumberOfLines - 1)
+        ReDim Preserve Zeilen(NumberOfLines - 1)
         InitLine = 0
         ' The header row is the first line that contains "0;1". Rows above it are ignored.
-        While InitLine < NumberOfLines AndAlso array(InitLine).IndexOf("0;1") < 0
+        While InitLine < NumberOfLines AndAlso Zeilen(InitLine).IndexOf("0;1") < 0
             InitLine += 1
         End While
         If InitLine >= NumberOfLines Then
             Return -1
         End If
-        KopfObjekte = array(InitLine).Split(";")
+        KopfObjekte = Zeilen(InitLine).Split(";")
         ReDim ZeilenObjekte(KopfObjekte.Length - 1)
         lbl_SteuerungsTyp.Text = KopfObjekte(0)
         ' FW300/FW303 write from language 1 upward; other types from language 2. Lower languages
@@ -132,7 +131,7 @@ Public Class Textprogrammer
         line = InitLine + 1
         While line < NumberOfLines
 
-            ZeilenObjekte = array(line).Split(";")
+            ZeilenObjekte = Zeilen(line).Split(";")
             arraycount = ZeilenObjekte.Length
             ' Each row is forced to the header width: short rows are padded with "kein Eintrag"
             ' and longer rows are cut.
@@ -145,7 +144,7 @@ Public Class Textprogrammer
             ElseIf arraycount > KopfObjekte.Length Then
                 ReDim Preserve ZeilenObjekte(KopfObjekte.Length - 1)
 
-                ZeilenObjekteAlle = array(line).Split(";")
+                ZeilenObjekteAlle = Zeilen(line).Split(";")
                 For i = 0 To KopfObjekte.Length - 1
                     ZeilenObjekte(i) = ZeilenObjekteAlle(i)
                 Next
@@ -288,7 +287,6 @@ Public Class Textprogrammer
 
     Private Sub Btn_Write_Click(sender As Object, e As EventArgs) Handles Btn_Write.Click
         Dim SpracheNummer As Integer
-        Dim locTimeSpan As TimeSpan
         Dim SpeicherPos As Integer
         Dim Checked As Boolean
         Dim Result As MsgBoxResult
@@ -315,8 +313,7 @@ Public Class Textprogrammer
                 Btn_Write.Text = "running"
                 AktLine = 1
                 Startzeit = Now
-                ' Subtracting the value from itself yields a zero TimeSpan.
-                SendeDauer = SendeDauer - SendeDauer
+                SendeDauer = TimeSpan.Zero
             Case WV_RUN
                 WriteVerifyState = WV_STOPPED
                 Btn_Write.Text = "stopped"
@@ -340,9 +337,8 @@ Public Class Textprogrammer
                 'Ausgabestring zuweisen
                 sendtext = FileArray(AktLine)(Startspalte + AktSprache)
                 'Eingaben im Hauptfeld anzeigen
-                locTimeSpan = SendeDauer + (Now - Startzeit)
                 ' The display shows the text before it is truncated or padded.
-                UpdateForm(AktLine, AktSprache, sendtext, locTimeSpan)
+                UpdateForm(AktLine, AktSprache, sendtext, SendeDauer + (Now - Startzeit))
                 ' Every text is sent as exactly 16 characters.
                 If sendtext.Length > 16 Then
                     sendtext = sendtext.Substring(0, 16)
@@ -374,13 +370,13 @@ Public Class Textprogrammer
                     End While
                     'Text lesen und Fehlerüberprüfung
                     If lbl_SteuerungsTyp.Text = "FW300" Or lbl_SteuerungsTyp.Text = "FW303" Then
-                        ErrState = COM.ReadText(CByte(0), CByte(8), SteuerNr, CByte(AktSprache), 50)
+                        ErrState = COM.ReadText(0, 8, SteuerNr, CByte(AktSprache), 50)
                     Else
                         ' Each line number owns a 128-byte block from address 1024, with 16 bytes
                         ' per language starting at language 2. For example, SteuerNr 3 and
                         ' language 4 give 384 + 32 + 1024 = 1440.
                         SpeicherPos = 128 * SteuerNr + 16 * (AktSprache - 2) + 1024
-                        ErrState = COM.ReadText(CByte(0), CByte(8), CByte(16), SpeicherPos)
+                        ErrState = COM.ReadText(0, 8, 16, SpeicherPos)
                     End If
                     If ErrState <> 0 Then
                         Result = MsgBox("Fehler beim Lesen: " & ErrState, MsgBoxStyle.RetryCancel)
@@ -411,7 +407,7 @@ Public Class Textprogrammer
         ' The program name goes out with line number 255 and language 0 after every exit from the
         ' loop, including stop and cancel.
         Do
-            ErrState = COM.SendText(0, 7, CByte(255), CByte(0), sendtext, 50, True)
+            ErrState = COM.SendText(0, 7, 255, 0, sendtext, 50, True)
             If ErrState <> 0 Then
                 Result = MsgBox("Fehler beim Senden: " & ErrState, MsgBoxStyle.RetryCancel)
                 If Result = MsgBoxResult.Cancel Then
@@ -510,7 +506,7 @@ Public Class Textprogrammer
         Dim SpracheNummer As Integer
         AktLine = 1
         AktSprache = 1
-        SendeDauer = SendeDauer - SendeDauer
+        SendeDauer = TimeSpan.Zero
         WriteVerifyState = WV_IDLE
         Btn_Write.Text = "Write&Verify"
         For SpracheNummer = 0 To Stopspalte - Startspalte
